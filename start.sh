@@ -9,16 +9,13 @@ fastcgi_port=${FASTCGI_PORT:-9000}
 dotnet build "$here/src/App.vbproj" -nologo -verbosity:quiet
 
 run=$(mktemp -d)
-chmod 755 "$run"
 cat > "$run/nginx.conf" <<CONF
 daemon off;
 pid $run/nginx.pid;
 error_log stderr;
 events {}
 http {
-    include /etc/nginx/mime.types;
     access_log off;
-    client_body_temp_path $run/client_body;
     server {
         listen 127.0.0.1:$port;
         root $here/src;
