@@ -58,13 +58,12 @@ Public Class BlockedIpAddressPageTests
 
     <Fact>
     Public Sub EveryLinkedFileIsServed()
-        Dim pageUri = New Uri(_site.BaseAddress, "error/blockedipaddress.aspx")
         Dim links = Regex.Matches(Body(_site.GetPage()), "(?:src|href)=""([^""]+)""").
             Select(Function(m) WebUtility.HtmlDecode(m.Groups(1).Value)).
             Where(Function(link) link <> "/").ToList()
         Assert.Equal(7, links.Count)
         For Each link In links
-            Dim response = _site.Client.GetAsync(New Uri(pageUri, link)).Result
+            Dim response = _site.Client.GetAsync(New Uri(_site.PageUri, link)).Result
             Assert.True(response.StatusCode = HttpStatusCode.OK, $"{link}: {response.StatusCode}")
         Next
     End Sub
@@ -83,7 +82,7 @@ Public Class BlockedIpAddressPageTests
         Dim viewState = Text.Encoding.Latin1.GetString(Convert.FromBase64String(fields("__VIEWSTATE")))
         Assert.DoesNotContain("PageBackground", viewState)
 
-        Dim response = _site.Client.PostAsync(New Uri(_site.BaseAddress, "error/blockedipaddress.aspx"), New FormUrlEncodedContent(fields)).Result
+        Dim response = _site.Client.PostAsync(_site.PageUri, New FormUrlEncodedContent(fields)).Result
         Assert.Equal(HttpStatusCode.OK, response.StatusCode)
         AssertInOrder(Body(response),
             "App_Themes/stylesheet-8000.css",

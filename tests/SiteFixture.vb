@@ -6,7 +6,7 @@ Public Class SiteFixture
     Implements IDisposable
 
     Public ReadOnly Root As String
-    Public ReadOnly BaseAddress As Uri
+    Public ReadOnly PageUri As Uri
     Public ReadOnly Client As New HttpClient()
     Private ReadOnly _server As Process
     Private ReadOnly _output As New Text.StringBuilder()
@@ -25,7 +25,7 @@ Public Class SiteFixture
         For Each listener In listeners
             listener.Stop()
         Next
-        BaseAddress = New Uri($"http://127.0.0.1:{port}/")
+        PageUri = New Uri($"http://127.0.0.1:{port}/error/blockedipaddress.aspx")
 
         Dim start As New ProcessStartInfo("bash", "start.sh") With {
             .WorkingDirectory = Root,
@@ -44,7 +44,7 @@ Public Class SiteFixture
         Do
             If _server.HasExited Then Throw New InvalidOperationException("start.sh stopped:" & vbLf & _output.ToString())
             Try
-                If Client.GetAsync(New Uri(BaseAddress, "error/blockedipaddress.aspx")).Result.StatusCode = HttpStatusCode.OK Then Return
+                If GetPage().StatusCode = HttpStatusCode.OK Then Return
             Catch ex As AggregateException
             End Try
             If DateTime.UtcNow > deadline Then Throw New TimeoutException("The site did not start:" & vbLf & _output.ToString())
@@ -59,7 +59,7 @@ Public Class SiteFixture
     End Sub
 
     Public Function GetPage(Optional query As String = "", Optional forwardedFor As String = Nothing) As HttpResponseMessage
-        Dim request As New HttpRequestMessage(HttpMethod.Get, New Uri(BaseAddress, "error/blockedipaddress.aspx" & query))
+        Dim request As New HttpRequestMessage(HttpMethod.Get, New Uri(PageUri, query))
         If forwardedFor IsNot Nothing Then request.Headers.TryAddWithoutValidation("X-Forwarded-For", forwardedFor)
         Return Client.SendAsync(request).Result
     End Function
