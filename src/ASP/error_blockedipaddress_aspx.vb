@@ -78,18 +78,11 @@ Namespace ASP
             Dim head As New HtmlHead("head")
             Head1 = head
             head.ID = "Head1"
-            Dim iconLink As HtmlLink = __BuildControl__control2()
-            Dim styleLink As HtmlLink
-            Dim pageTitle As HtmlTitle
-            Dim headLiteral As Literal
             Dim parser As IParserAccessor = head
-            parser.AddParsedSubObject(iconLink)
-            styleLink = __BuildControl__control3()
-            parser.AddParsedSubObject(styleLink)
-            pageTitle = __BuildControl__control4()
-            parser.AddParsedSubObject(pageTitle)
-            headLiteral = __BuildControllitHead()
-            parser.AddParsedSubObject(headLiteral)
+            parser.AddParsedSubObject(__BuildControl__control2())
+            parser.AddParsedSubObject(__BuildControl__control3())
+            parser.AddParsedSubObject(__BuildControl__control4())
+            parser.AddParsedSubObject(__BuildControllitHead())
             ' Resource spans are contiguous: 0+550=550, 550+403=953, 953+531=1484, then 1484 for
             ' 318. Changing one offset or length shifts every following span.
             parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(0, 550, True))
@@ -136,12 +129,9 @@ Namespace ASP
             Dim codeBlock As New Telerik.Web.UI.RadCodeBlock()
             RadCodeBlock2 = codeBlock
             codeBlock.ID = "RadCodeBlock2"
-            Dim logoImage As HtmlImage = __BuildControlImg1()
-            Dim errorImage As System.Web.UI.WebControls.Image
             Dim parser As IParserAccessor = codeBlock
-            parser.AddParsedSubObject(logoImage)
-            errorImage = __BuildControlImage1()
-            parser.AddParsedSubObject(errorImage)
+            parser.AddParsedSubObject(__BuildControlImg1())
+            parser.AddParsedSubObject(__BuildControlImage1())
             ' The delegate renders children by index, so Controls(0) must stay the logo and
             ' Controls(1) the error icon. Reordering the AddParsedSubObject calls above swaps
             ' them.
@@ -166,15 +156,11 @@ Namespace ASP
             Dim form As New HtmlForm()
             form1 = form
             form.ID = "form1"
-            Dim manager As Telerik.Web.UI.RadScriptManager
-            Dim codeBlock As Telerik.Web.UI.RadCodeBlock
             Dim parser As IParserAccessor = form
             parser.AddParsedSubObject(New LiteralControl(vbCrLf))
-            manager = __BuildControlRadScriptManager2()
-            parser.AddParsedSubObject(manager)
+            parser.AddParsedSubObject(__BuildControlRadScriptManager2())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf))
-            codeBlock = __BuildControlRadCodeBlock2()
-            parser.AddParsedSubObject(codeBlock)
+            parser.AddParsedSubObject(__BuildControlRadCodeBlock2())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf))
             Return form
         End Function
@@ -185,15 +171,11 @@ Namespace ASP
             __ctrl.ViewStateEncryptionMode = ViewStateEncryptionMode.Always
             ' The culture is set before any control is created.
             InitializeCulture()
-            Dim head As HtmlHead
-            Dim form As HtmlForm
             Dim parser As IParserAccessor = __ctrl
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & vbCrLf & "<!DOCTYPE html>" & vbCrLf & vbCrLf & "<html xmlns=""http://www.w3.org/1999/xhtml"">" & vbCrLf))
-            head = __BuildControlHead1()
-            parser.AddParsedSubObject(head)
+            parser.AddParsedSubObject(__BuildControlHead1())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "<body class=""PageBackground"">" & vbCrLf))
-            form = __BuildControlform1()
-            parser.AddParsedSubObject(form)
+            parser.AddParsedSubObject(__BuildControlform1())
             parser.AddParsedSubObject(New LiteralControl("         " & vbCrLf & "</body>" & vbCrLf & "</html>" & vbCrLf))
         End Sub
 
