@@ -39,7 +39,7 @@ Namespace ASP
         End Property
 
         <System.Diagnostics.DebuggerNonUserCode()>
-        Private Function __BuildControl__control2() As HtmlLink
+        Private Function __BuildControlIconLink() As HtmlLink
             Dim iconLink As New HtmlLink()
             CType(iconLink, IAttributeAccessor).SetAttribute("rel", "shortcut icon")
             CType(iconLink, IAttributeAccessor).SetAttribute("type", "image/x-icon")
@@ -48,7 +48,7 @@ Namespace ASP
         End Function
 
         <System.Diagnostics.DebuggerNonUserCode()>
-        Private Function __BuildControl__control3() As HtmlLink
+        Private Function __BuildControlStylesheetLink() As HtmlLink
             Dim styleLink As New HtmlLink()
             styleLink.Href = "~/App_Themes/stylesheet-8000.css"
             CType(styleLink, IAttributeAccessor).SetAttribute("rel", "stylesheet")
@@ -57,7 +57,7 @@ Namespace ASP
         End Function
 
         <System.Diagnostics.DebuggerNonUserCode()>
-        Private Function __BuildControl__control4() As HtmlTitle
+        Private Function __BuildControlTitle() As HtmlTitle
             Dim pageTitle As New HtmlTitle()
             Return pageTitle
         End Function
@@ -79,9 +79,9 @@ Namespace ASP
             Head1 = head
             head.ID = "Head1"
             Dim parser As IParserAccessor = head
-            parser.AddParsedSubObject(__BuildControl__control2())
-            parser.AddParsedSubObject(__BuildControl__control3())
-            parser.AddParsedSubObject(__BuildControl__control4())
+            parser.AddParsedSubObject(__BuildControlIconLink())
+            parser.AddParsedSubObject(__BuildControlStylesheetLink())
+            parser.AddParsedSubObject(__BuildControlTitle())
             parser.AddParsedSubObject(__BuildControllitHead())
             ' Resource spans are contiguous: 0+550=550, 550+403=953, 953+531=1484, then 1484 for
             ' 318. Changing one offset or length shifts every following span.
